@@ -18,16 +18,6 @@ Namespace ASP
         Private Shared s_initialized As Boolean
         Private Shared s_fileDependencies As Object
 
-        Protected WithEvents Head1 As HtmlHead
-        Protected WithEvents litHead As Literal
-        Protected WithEvents form1 As HtmlForm
-        Protected WithEvents Image2 As Image
-        Protected WithEvents SubmitButton As LinkButton
-        Protected WithEvents CancelButton As LinkButton
-        Protected WithEvents repeaterResults As Repeater
-        Protected WithEvents labelNoInvalidResults1 As Label
-        Protected WithEvents repeaterInvalidResults1 As Repeater
-
         <DebuggerNonUserCode>
         Public Sub New()
             MyBase.New()
