@@ -53,6 +53,8 @@ Partial Class admin_users_importlocalaccounts
             repeaterInvalidResults1.DataSource = RadUpload1.InvalidFiles
             repeaterInvalidResults1.DataBind()
         ElseIf RadUpload1.UploadedFiles.Count > 0 Then
+            labelNoInvalidResults1.Visible = True
+            repeaterResults.Visible = True
             repeaterResults.DataSource = RadUpload1.UploadedFiles
             repeaterResults.DataBind()
 

@@ -55,7 +55,7 @@ Public Class SiteFixture
                 End Try
             Loop
         End Using
-        Using command As SqliteCommand = OpenDatabase().CreateCommand()
+        Using connection As SqliteConnection = OpenDatabase(), command As SqliteCommand = connection.CreateCommand()
             command.CommandText = "INSERT OR IGNORE INTO SecurityAdminRoles (UserID, RoleName) VALUES (@UserID, @RoleName)"
             command.Parameters.AddWithValue("@UserID", "test-admin")
             command.Parameters.AddWithValue("@RoleName", "PS User Accounts")
