@@ -47,6 +47,16 @@ Public Class ImportPageTests
     End Sub
 
     <Fact>
+    Public Sub GenerateButtonOpensTheTemplate()
+        Using client As HttpClient = _site.NewClient("test-admin")
+            Dim page As String = client.GetStringAsync(SiteFixture.PageUrl).Result
+            Assert.Matches("<button id=""GenerateButton""[^>]*onclick=""openTemplate\(", page)
+            Assert.Contains("document.location.href = 'useraccountlocalloginstemplate.csv';", page)
+            Assert.Equal(Header, client.GetStringAsync("/admin/users/useraccountlocalloginstemplate.csv").Result.Replace(vbCr, ""))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SubmitOfACsvFileImportsItsRows()
         Dim csv As String = Header &
             _prefix & "a,Ann,Lee," & _prefix & "a@example.com,pass-a,1" & vbLf &
