@@ -9,15 +9,15 @@ Partial Class admin_users_importlocalaccounts
     Inherits System.Web.UI.Page
 
     Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Common.QuerySessionStatus(Page.Request.Url.AbsolutePath)
         If Not Page.IsPostBack Then
-            Common.QuerySessionStatus(Page.Request.Url.AbsolutePath)
             litHead.Text = System.Environment.NewLine & Common.ReturnCSSStyling()
+        End If
 
-            If Not SecurityAdmin.QueryIfSecurityAdminRole("PS User Accounts") Then
-                ' Passing True ends the response, so nothing else on the page runs for users
-                ' without this role.
-                Response.Redirect("/error/nonsecurityadmin.aspx", True)
-            End If
+        If Not SecurityAdmin.QueryIfSecurityAdminRole("PS User Accounts") Then
+            ' Passing True ends the response, so nothing else on the page runs for users
+            ' without this role.
+            Response.Redirect("/error/nonsecurityadmin.aspx", True)
         End If
     End Sub
 

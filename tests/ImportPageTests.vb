@@ -36,6 +36,16 @@ Public Class ImportPageTests
             Assert.Equal(HttpStatusCode.Found, response.StatusCode)
             Assert.Equal("/error/nonsecurityadmin.aspx", response.Headers.Location.OriginalString)
         End Using
+
+        ' A postback of Submit, on a form that a security admin opened, is sent away and imports nothing.
+        Dim csv As String = Header & _prefix & "a,Ann,Lee,,pass-a,1" & vbLf
+        Using admin As HttpClient = _site.NewClient("test-admin"), client As HttpClient = _site.NewClient("test-user"),
+              response As HttpResponseMessage = _site.PostBack(client, "SubmitButton", _prefix & ".csv", csv, admin)
+            Assert.Equal(HttpStatusCode.Found, response.StatusCode)
+            Assert.Equal("/error/nonsecurityadmin.aspx", response.Headers.Location.OriginalString)
+        End Using
+        File.Delete(Path.Combine(_site.Root, "src", "upload", _prefix & ".csv"))
+        Assert.Empty(ReadAccounts(_prefix))
     End Sub
 
     <Fact>

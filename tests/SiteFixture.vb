@@ -73,10 +73,11 @@ Public Class SiteFixture
 
     ''' <summary>
     ''' Opens the page as a browser would, then posts it back as a click on eventTarget, with
-    ''' file (name, content) in the upload field when given.
+    ''' file (name, content) in the upload field when given. The page is opened by formClient
+    ''' when given, else by client.
     ''' </summary>
-    Public Function PostBack(client As HttpClient, eventTarget As String, Optional fileName As String = Nothing, Optional fileContent As String = Nothing) As HttpResponseMessage
-        Dim page As String = client.GetStringAsync(PageUrl).Result
+    Public Function PostBack(client As HttpClient, eventTarget As String, Optional fileName As String = Nothing, Optional fileContent As String = Nothing, Optional formClient As HttpClient = Nothing) As HttpResponseMessage
+        Dim page As String = If(formClient, client).GetStringAsync(PageUrl).Result
         Dim form As New MultipartFormDataContent()
         For Each field In {"__VIEWSTATE", "__EVENTVALIDATION"}
             form.Add(New StringContent(Regex.Match(page, "id=""" & field & """ value=""([^""]*)""").Groups(1).Value), field)
