@@ -30,9 +30,7 @@ Partial Class admin_users_importlocalaccounts
         ' Starting from a suffix of 1, try each next number until no file by that name exists. For
         ' example, users.csv becomes users1.csv, then users2.csv.
         While (IO.File.Exists(filePath))
-            ' Increment raises index by one in place and returns the new value, so Max yields
-            ' index plus one.
-            index = Math.Max(Threading.Interlocked.Increment(index), index - 1)
+            index += 1
             filePath = Path.Combine(FolderPath, file.GetNameWithoutExtension() + index.ToString() + file.GetExtension())
         End While
 
