@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.HtmlControls
@@ -370,8 +369,8 @@ Namespace ASP
             ' The file name comes from the uploaded file, so it is HTML-encoded before rendering.
             ' The size is numeric, so it is left unencoded. The data item must expose a non-null
             ' ContentLength, because calling ToString on Nothing throws.
-            itemLiteral.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(DataBinder.Eval(item.DataItem, "FileName")), CultureInfo.CurrentCulture))
-            itemLiteral.SetDataBoundString(1, Convert.ToString(DataBinder.Eval(item.DataItem, "ContentLength").ToString() & " bytes", CultureInfo.CurrentCulture))
+            itemLiteral.SetDataBoundString(0, HttpUtility.HtmlEncode(DataBinder.Eval(item.DataItem, "FileName")))
+            itemLiteral.SetDataBoundString(1, DataBinder.Eval(item.DataItem, "ContentLength").ToString() & " bytes")
         End Sub
 
         <DebuggerNonUserCode>
@@ -438,10 +437,10 @@ Namespace ASP
         Public Sub DataBindInvalidResultsItem(sender As Object, e As EventArgs)
             Dim itemLiteral As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             Dim item As RepeaterItem = CType(itemLiteral.BindingContainer, RepeaterItem)
-            itemLiteral.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(DataBinder.Eval(item.DataItem, "FileName")), CultureInfo.CurrentCulture))
-            itemLiteral.SetDataBoundString(1, Convert.ToString(DataBinder.Eval(item.DataItem, "ContentLength").ToString() & " bytes", CultureInfo.CurrentCulture))
+            itemLiteral.SetDataBoundString(0, HttpUtility.HtmlEncode(DataBinder.Eval(item.DataItem, "FileName")))
+            itemLiteral.SetDataBoundString(1, DataBinder.Eval(item.DataItem, "ContentLength").ToString() & " bytes")
             ' The content type is supplied with the upload, so it is encoded like the file name.
-            itemLiteral.SetDataBoundString(2, Convert.ToString(HttpUtility.HtmlEncode(DataBinder.Eval(item.DataItem, "ContentType").ToString()), CultureInfo.CurrentCulture))
+            itemLiteral.SetDataBoundString(2, HttpUtility.HtmlEncode(DataBinder.Eval(item.DataItem, "ContentType").ToString()))
         End Sub
 
         <DebuggerNonUserCode>
